@@ -4,7 +4,7 @@ Option Explicit On
 '   unt eigentlicher Punkt grösser als der Geschwindigkeitsgrenzwert, ob
 ' die Höhendifferenz beim errechnen berücksichtig wird und welche Entfernung in Meter.
 ' Optional gibt  die Zeitdifferenz zwischen den Messungen  
-Module ModGeoNMEA
+Public Module ModGeoNMEA
 
 #Region "Funktion, Unterprogramm"
 
