@@ -204,7 +204,9 @@ Public Module ModGeoNMEA
 
         ' 60 / pnTime * 60 equals 3600 / pnTime, so both branches give km/h. Example: 0.5 km in 30
         ' s gives 60 / 30 * 60 * 0.5 = 60 km/h. From 3600 s on, the speed stays 0, so the point
-        ' never counts as moving.
+        ' never counts as moving. At 0 s it stays 0 too, instead of dividing by zero.
+        If pnTime = 0 Then Return adblSpeed
+
         If pnTime < 60 Then
             ' max. speed is 60km / min
             adblSpeed = ((60 / pnTime) * 60 * pdblDistance)

@@ -67,8 +67,9 @@ Public Class GeoNMEATests
     End Sub
 
 
-    ' Unter 60 s und unter 3600 s in km/h, ab 3600 s Geschwindigkeit 0
+    ' Unter 60 s und unter 3600 s in km/h, bei 0 s und ab 3600 s Geschwindigkeit 0
     <Theory>
+    <InlineData(0, 0)>
     <InlineData(30, 134)>
     <InlineData(3600, 0)>
     Sub IsMoving_SpeedByTimeSpan(ByVal pnSeconds As Long, ByVal pnExpected As Long)
