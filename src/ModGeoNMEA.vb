@@ -41,7 +41,7 @@ Public Module ModGeoNMEA
         Dim anPtDiff As Long
         Dim adblDistanz As Double
 
-        Dim anSpeed As Double
+        Dim adblSpeed As Double
 
 
         ' Format der Devizentrennung überprüfen und berichtigen
@@ -79,12 +79,12 @@ Public Module ModGeoNMEA
         ' --- Geschwindigkeit Errechnen ---
         '     - Km pro Stunde -
 
-        anSpeed = CalcSpeed(anPtDiff, adblDistanz)
-        pnSpeed = CLng(anSpeed)
+        adblSpeed = CalcSpeed(anPtDiff, adblDistanz)
+        pnSpeed = CLng(adblSpeed)
 
 
         ' --- Prüfung ob Geschwindigkeit unter dem Limit ---
-        If anSpeed >= pnSpeedLimit Then
+        If adblSpeed >= pnSpeedLimit Then
             bMov = True
         End If
 
